@@ -28,8 +28,11 @@ Public Class Form1
 
         intPlanNumber = 1
         StrmReader = New System.IO.StreamReader(SourceFile)
-        strFullFile = StrmReader.ReadToEnd
-        StrmReader.Close()
+        Try
+            strFullFile = StrmReader.ReadToEnd
+        Finally
+            StrmReader.Close()
+        End Try
         Do While strFullFile <> ""
             ' Text after the last closing tag writes no file, and neither does a file with no
             ' closing tag.
@@ -45,22 +48,29 @@ Public Class Form1
             ' 3.sqlplan". An existing file of that name is overwritten.
             strSinglePlanFilename = DestinationFolder + "\plan " + intPlanNumber.ToString + ".sqlplan"
             StrmWriter = New System.IO.StreamWriter(strSinglePlanFilename)
-            StrmWriter.Write(strSinglePlanOutput)
-            StrmWriter.Close()
-            StrmWriter.Dispose()
+            Try
+                StrmWriter.Write(strSinglePlanOutput)
+            Finally
+                StrmWriter.Close()
+                StrmWriter.Dispose()
+            End Try
             intPlanNumber = intPlanNumber + 1
         Loop
     End Sub
     ''' <summary>
     ''' Runs once the worker ends and undoes the lock-out set in Button3_Click.
     ''' </summary>
-    Private Sub ResetUI() Handles ProcessFile.RunWorkerCompleted
+    Private Sub ResetUI(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles ProcessFile.RunWorkerCompleted
         Timer1.Enabled = False
         Button1.Enabled = True
         Button2.Enabled = True
         Button3.Enabled = True
         ProgressBar1.Visible = False
         ProgressBar1.Value = ProgressBar1.Minimum
+        If e.Error IsNot Nothing Then
+            MsgBox("File not processed.  " + e.Error.Message)
+            Return
+        End If
         MsgBox("File Processed")
     End Sub
 

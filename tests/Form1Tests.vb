@@ -68,6 +68,17 @@ Public Class Form1Tests
         Assert.Equal({"plan 1.sqlplan", "plan 2.sqlplan"}, Written())
         Assert.Equal("<ShowPlanXML>1</ShowPlanXML>", File.ReadAllText(Path.Combine(Destination, "plan 1.sqlplan")))
         Assert.Equal(vbCrLf & "<ShowPlanXML>2</ShowPlanXML>", File.ReadAllText(Path.Combine(Destination, "plan 2.sqlplan")))
+
+        ' A folder where the second plan goes makes its write fail, and Go says so.
+        File.Delete(Source)
+        File.Move(Source & ".held", Source)
+        File.Delete(Path.Combine(Destination, "plan 2.sqlplan"))
+        Directory.CreateDirectory(Path.Combine(Destination, "plan 2.sqlplan"))
+        RunningForm.Press(Program.Form, "Go")
+        RunningForm.Answer("Yes")
+        Assert.StartsWith("File not processed.", RunningForm.Answer("OK"))
+        Assert.Equal(3, Buttons().Length)
+        Assert.Equal({"plan 1.sqlplan"}, Written())
     End Sub
 
     <Fact>
