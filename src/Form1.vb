@@ -79,7 +79,6 @@ Public Class Form1
     End Sub
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
-        Dim strFile As String
         Dim arrFiles() As String
         Dim intFileNo As Integer
 
@@ -109,8 +108,7 @@ Public Class Form1
                 ' Only files directly in the folder are deleted; subfolders stay.
                 arrFiles = System.IO.Directory.GetFiles(DestinationFolder)
                 For intFileNo = 0 To arrFiles.Length - 1
-                    strFile = arrFiles(intFileNo)
-                    System.IO.File.Delete(strFile)
+                    System.IO.File.Delete(arrFiles(intFileNo))
                 Next
             Else
                 MsgBox("Operation Canceled.")
